@@ -14,13 +14,13 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' Resolves against the working directory, not this program's folder.
+    ''' Resolves against this program's own folder, not the working directory.
     ''' </summary>
     Function AppPath() As String
-        If Right(IO.Directory.GetCurrentDirectory, 1) = "\" Then
-            Return IO.Directory.GetCurrentDirectory
+        If Right(My.Application.Info.DirectoryPath, 1) = "\" Then
+            Return My.Application.Info.DirectoryPath
         Else
-            Return IO.Directory.GetCurrentDirectory & "\"
+            Return My.Application.Info.DirectoryPath & "\"
         End If
     End Function
 

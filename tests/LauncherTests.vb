@@ -4,14 +4,14 @@ Public Class LauncherTests
 
     ReadOnly Folder As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/bin/Debug/net48"))
 
-    Function Start(file As String, arguments As String) As Process
-        Return Process.Start(New ProcessStartInfo(file, arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False})
+    Function Start(file As String, arguments As String, Optional workingFolder As String = Nothing) As Process
+        Return Process.Start(New ProcessStartInfo(file, arguments) With {.WorkingDirectory = If(workingFolder, Folder), .UseShellExecute = False})
     End Function
 
-    Function Launch(arguments As String) As String()
-        Dim log = IO.Path.Combine(Folder, "launched.log")
+    Function Launch(arguments As String, Optional workingFolder As String = Nothing) As String()
+        Dim log = IO.Path.Combine(If(workingFolder, Folder), "launched.log")
         IO.File.Delete(log)
-        Start("mono", "StartAsAdmin.exe " & arguments).WaitForExit()
+        Start("mono", """" & IO.Path.Combine(Folder, "StartAsAdmin.exe") & """ " & arguments, workingFolder).WaitForExit()
         Threading.Thread.Sleep(1000)
         Return IO.File.ReadAllLines(log)
     End Function
@@ -29,6 +29,8 @@ Public Class LauncherTests
         Dim line = Launch("one two").First()
         Assert.StartsWith(IO.Path.Combine(Folder, "FunMouse.exe "), line)
         Assert.EndsWith(" one two -runasadmin", line)
+        ' Started from another working folder, it still starts FunMouse.exe from its own folder.
+        Assert.StartsWith(IO.Path.Combine(Folder, "FunMouse.exe "), Launch("", IO.Path.GetTempPath()).First())
     End Sub
 
     <Fact>
