@@ -67,7 +67,11 @@ Module Module1
             .StartInfo = startInfo
 
             ' Start the child process.
-            .Start()
+            Try
+                .Start()
+            Catch ex As ComponentModel.Win32Exception When ex.NativeErrorCode = 1223 ' The prompt was declined.
+                End
+            End Try
 
             System.Threading.Thread.Sleep(1500)
             Shell(AppPath() & "funmousehelper.exe", AppWinStyle.MinimizedFocus)
