@@ -58,7 +58,7 @@ Module Module1
         ' last, the slot before it stays Nothing, and element 0 is this launcher's own path.
         ReDim Preserve args(args.Length + 1)
         args(args.Length - 1) = "-runasadmin"
-        Dim startInfo As New ProcessStartInfo(AppPath() & "FunMouse.exe", Join(args))
+        Dim startInfo As New ProcessStartInfo(AppPath() & "FunMouse.exe", Join(args.Select(Function(a) If(InStr(a, " ") > 0, """" & a & """", a)).ToArray()))
         ' The "runas" verb asks Windows for elevation; a declined prompt makes Start throw.
         startInfo.Verb = "runas"
         Dim classProcess As New Process()
