@@ -1,7 +1,7 @@
 Imports System.Diagnostics
 Module Module1
 
-    Function IsProcessRunning(name As [String]) As Boolean
+    Function IsProcessRunning(name As String) As Boolean
         Dim p As Process
         For Each p In Process.GetProcesses()
             ' Substring match, so any process whose name contains the text counts.
